@@ -320,7 +320,7 @@ Public Class mFrmH1246JS
             .Text = gstrPGMID + "_" + Replace(Replace(gHeaderTitle, "　", ""), " ", "")
             .CntHP.mcntHP_Init()
             .CntHP.mcntHP_NAME(0) = gHeaderTitle
-            .CntHP.mcntHP_NAME(1) = gstrName
+            .CntHP.mcntHP_NAME(1) = gstrIni名称
             .CntHP.mcntHP_NAME(2) = gstrVER
             .CntHP.mcntHP_NAME(3) = "店舗番号:"
             .CntHP.mcntHP_NAME(4) = Format(gintIni店舗, "####0")
@@ -1584,7 +1584,7 @@ Public Class mFrmH1246JS
                     .subFkey_Function()
 
                 Case 12
-                    Call Fnc処理実行()
+                    If fnc実行条件チェック() = True Then Call Fnc処理実行()
             End Select
         End With
         e = 0
