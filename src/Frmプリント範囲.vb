@@ -44,6 +44,7 @@ Public Class Frmプリント範囲
     Public WithEvents chk1_1 As New CheckBox
     Public WithEvents chk1_2 As New CheckBox
     Private gbxChk1 As New GroupBox
+    Private lblガイド As New Label                  'ガイダンス（Memo1）
 #End Region
 #Region "初期処理"
     Public Sub New()
@@ -53,11 +54,15 @@ Public Class Frmプリント範囲
         Me.StartPosition = FormStartPosition.CenterScreen
         CntHP.Dock = DockStyle.Top
         CntFP.Dock = DockStyle.Bottom
+        CntHP.TabStop = False
+        CntFP.TabStop = False
         gbxChk1.Controls.Add(chk1_1)
         gbxChk1.Controls.Add(chk1_2)
         Me.Controls.Add(CntHP)
         Me.Controls.Add(CntFP)
+        lblガイド.SetBounds(20, 420, 900, 22)
         Me.Controls.Add(gbxChk1)
+        Me.Controls.Add(lblガイド)
     End Sub
     Private Sub Frmプリント範囲_Load(sender As Object, e As EventArgs) Handles Me.Load
         glngIni担当者 = mdlH1246JS.glngIni担当者
@@ -124,8 +129,7 @@ Public Class Frmプリント範囲
     End Sub
     'フォーカス取得　ガイダンス（Memo1）表示
     Private Sub txt_Enter(sender As Object, e As EventArgs)
-        CntFP.mcntFPstrMsg = Trim(gudt項目Data(sender.Tag).mstrMemo1)
-        CntFP.cntsubFP_Disp(5)
+        lblガイド.Text = Trim(gudt項目Data(sender.Tag).mstrMemo1)
         RaiseEvent Frmプリント範囲_Got(sender.Tag)
     End Sub
     Private Sub txt_Leave(sender As Object, e As EventArgs)

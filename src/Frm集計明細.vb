@@ -47,11 +47,12 @@ Public Class Frm集計明細
     Public Sub New()
         MyBase.New()
         Me.Text = "集計明細"
-        Me.ClientSize = New Size(800, 500)
+        Me.ClientSize = New Size(1000, 500)
         Me.KeyPreview = True
         Me.StartPosition = FormStartPosition.CenterScreen
         dgvMeisai.Dock = DockStyle.Fill
         dgvMeisai.ReadOnly = True
+        dgvMeisai.AllowUserToAddRows = False
         CntFP.Dock = DockStyle.Bottom
         Me.Controls.Add(dgvMeisai)
         Me.Controls.Add(CntFP)

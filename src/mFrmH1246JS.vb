@@ -264,6 +264,8 @@ Public Class mFrmH1246JS
         ' コマンドライン取得
         mstrCommand = Command()
         subXml_画面定義_Read()
+        ' 画面定義が読めずに閉じた場合（FormClosed 済み）は以降の処理をしない
+        If Me.IsDisposed Then Exit Sub
         '端数処理　取得
         With gobjSystm
             .subシステム_Clear_All()
@@ -290,6 +292,7 @@ Public Class mFrmH1246JS
     ''' and then shows it modally.
     ''' </summary>
     Private Sub FrmH1246JS_Shown(sender As Object, e As EventArgs) Handles MyBase.Shown
+        If Me.IsDisposed Then Exit Sub
         With gFrmプリント範囲
             AddHandler .Frmプリント範囲_ShownGo, AddressOf gFrmプリント範囲_ShownGo
             AddHandler .Frmプリント範囲_Disp_New_Go, AddressOf gFrmプリント範囲_Disp_New_Go
@@ -413,6 +416,8 @@ Public Class mFrmH1246JS
             Call subCommand_処理()
             ' *** フォームの表示処理
             .ShowDialog()
+            ' Mono では無効（Enabled=False）のフォームの Close は無視されるため、有効にしてから閉じる
+            Me.Enabled = True
             Me.Close()
         End With
     End Sub
@@ -473,6 +478,8 @@ Public Class mFrmH1246JS
                     Call MsgBox(gobjCommDB.mstrMsg_1)
                 End If
                 streamReader.Close()
+                ' Mono では無効（Enabled=False）のフォームの Close は無視されるため、有効にしてから閉じる
+                Me.Enabled = True
                 Me.Close()
             End Try
         Else
