@@ -105,11 +105,12 @@ Public Class RunTests
     <Fact>
     Public Sub メーカーが空ならメッセージ17で何もしない()
         Dim frm As Frmプリント範囲 = fncProgram_Start()
-        Dim lngLog As Long = New FileInfo(gstrLogFile).Length
+        Dim fncLog As Func(Of String) = Function() IIf(File.Exists(gstrLogFile), File.ReadAllText(gstrLogFile), "")
+        Dim strLog As String = fncLog()
         sub範囲_Set(frm, "", "A001")
         subKey(frm, Keys.F12)
         Assert.True(fncWait(Function() fncUI(frm, Function() frm.CntFP.lblMsg.Text) = fncMsg(17)))
-        Assert.Equal(lngLog, New FileInfo(gstrLogFile).Length)
+        Assert.Equal(strLog, fncLog())
         Assert.False(gFrm集計明細.IsHandleCreated)
         sub終了(frm)
     End Sub
