@@ -32,7 +32,7 @@ Public Class RunTests
         Dim frmSum As Frm集計明細 = gFrm集計明細
         sub範囲_Set(frm, strMaker, "A001", strColor)
         subKey(frm, Keys.F12)
-        Assert.True(fncWait(Function() frmSum.Visible AndAlso fncUI(frmSum, Function() frmSum.dgvMeisai.DataSource IsNot Nothing)))
+        Assert.True(fncWait(Function() fnc表示中(frmSum) AndAlso fncUI(frmSum, Function() frmSum.dgvMeisai.DataSource IsNot Nothing)))
         Return frmSum
     End Function
     Private Function fnc件数(ByVal strSQL As String) As Long

@@ -63,7 +63,7 @@ Public Module TestHelper
         mthdProgram.Start()
         fncWait(Function() frmRange IsNot Nothing)
         If blnWait Then
-            Assert.True(fncWait(Function() frmRange.Visible), "範囲画面が出ない")
+            Assert.True(fncWait(Function() fnc表示中(frmRange)), "範囲画面が出ない")
         End If
         Return frmRange
     End Function
@@ -84,10 +84,14 @@ Public Module TestHelper
     Public Function fncForm(ByVal strText As String) As Form
         Dim frmFind As Form = Nothing
         fncWait(Function()
-                    frmFind = fncOpenForms().FirstOrDefault(Function(f) f.Text = strText AndAlso f.Visible)
+                    frmFind = fncOpenForms().FirstOrDefault(Function(f) f.Text = strText AndAlso fnc表示中(f))
                     Return frmFind IsNot Nothing
                 End Function)
         Return frmFind
+    End Function
+    ' 表示され、ハンドルができている（Invoke できる）
+    Public Function fnc表示中(ByVal frm As Form) As Boolean
+        Return frm.Visible AndAlso frm.IsHandleCreated
     End Function
     Private Function fncOpenForms() As Form()
         Try
@@ -109,7 +113,7 @@ Public Module TestHelper
     Public Function fncMsg_Wait() As String
         Dim frmMsg As Form = Nothing
         If fncWait(Function()
-                       frmMsg = fncOpenForms().FirstOrDefault(Function(f) f.GetType().Name = "MessageBoxForm")
+                       frmMsg = fncOpenForms().FirstOrDefault(Function(f) f.GetType().Name = "MessageBoxForm" AndAlso fnc表示中(f))
                        Return frmMsg IsNot Nothing
                    End Function) = False Then
             Return Nothing
