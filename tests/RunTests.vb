@@ -5,7 +5,7 @@ Public Class RunTests
     ' メーカー100・品番A001 の BLACK/WHITE × M/L を店舗 1～5 に、同じ品番の他メーカー（200）の商品を店舗 1 に置く。
     ' 各店舗・商品の移動は 7=10 1=3 8=2 9=1 10=4 11=1 12=2 と取得しない 2=100 で、集計は 17（店舗 1～4 で 68）
     Private Sub subData_Set()
-        subSQL("DELETE FROM SYOHN", "DELETE FROM IDOTZ", "DELETE FROM CRSSMALL_REQ")
+        subSQL("ALTER TABLE IDOTZ DROP CONSTRAINT IF EXISTS IDOTZ_TEST", "DELETE FROM SYOHN", "DELETE FROM IDOTZ", "DELETE FROM CRSSMALL_REQ")
         Dim lngTenpo As New List(Of Long), lngCd As New List(Of Long), lngMaker As New List(Of Long), lngZkosu As New List(Of Long)
         Dim strColor As New List(Of String), strSize As New List(Of String)
         For intTenpo As Integer = 1 To 5
