@@ -37,6 +37,7 @@ Public Module TestHelper
     ' 本体（mFrmH1246JS.Main）を別スレッドで起動し、範囲画面が出るまで待つ
     Public Function fncProgram_Start(Optional ByVal blnWait As Boolean = True) As Frmプリント範囲
         Dim frmRange As Frmプリント範囲 = Nothing
+        Dim blnShown As Boolean = False
         mthdProgram = New Thread(Sub()
                                      ' 前回の終了（FormClosed）で Nothing になったグローバルを作り直す
                                      gobjCommDB = New clsCommDB
@@ -55,7 +56,9 @@ Public Module TestHelper
                                      gdtbMain = New DataTable
                                      gdtbMainC = New DataTable
                                      gdtbMainI = New DataTable
-                                     frmRange = gFrmプリント範囲
+                                     frmRange = fnc保持(gFrmプリント範囲)
+                                     fnc保持(gFrm集計明細)
+                                     AddHandler frmRange.Frmプリント範囲_ShownGo, Sub() blnShown = True
                                      mFrmH1246JS.Main()
                                  End Sub)
         mthdProgram.SetApartmentState(ApartmentState.STA)
@@ -63,13 +66,18 @@ Public Module TestHelper
         mthdProgram.Start()
         fncWait(Function() frmRange IsNot Nothing)
         If blnWait Then
-            Assert.True(fncWait(Function() fnc表示中(frmRange)), "範囲画面が出ない")
+            Assert.True(fncWait(Function() blnShown), "範囲画面が出ない")
         End If
         Return frmRange
     End Function
     ' 本体の終了を待つ
     Public Function fncProgram_End() As Boolean
         Return mthdProgram.Join(20000)
+    End Function
+    ' Mono では破棄していないモーダル画面のファイナライザーが親画面のレイアウトで落ちるため、試験で触れた画面は止める
+    Private Function fnc保持(ByVal frm As Form) As Form
+        If frm IsNot Nothing Then GC.SuppressFinalize(frm)
+        Return frm
     End Function
     ' 条件が成り立つまで待つ（最大 20 秒）
     Public Function fncWait(ByVal fnc As Func(Of Boolean)) As Boolean
@@ -87,7 +95,7 @@ Public Module TestHelper
                     frmFind = fncOpenForms().FirstOrDefault(Function(f) f.Text = strText AndAlso fnc表示中(f))
                     Return frmFind IsNot Nothing
                 End Function)
-        Return frmFind
+        Return fnc保持(frmFind)
     End Function
     ' 表示され、ハンドルができている（Invoke できる）
     Public Function fnc表示中(ByVal frm As Form) As Boolean
@@ -118,6 +126,7 @@ Public Module TestHelper
                    End Function) = False Then
             Return Nothing
         End If
+        fnc保持(frmMsg)
         Dim strMsg As String = frmMsg.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frmMsg)
         frmMsg.Invoke(New MethodInvoker(AddressOf frmMsg.Close))
         Return strMsg
