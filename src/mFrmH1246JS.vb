@@ -950,7 +950,8 @@ Public Class mFrmH1246JS
             gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, Nothing)
             blnRetSQL = False
         End Try
-        mdrdMate.Close()
+        ' 初回の ExecuteReader が失敗した場合、リーダーは未設定
+        If mdrdMate IsNot Nothing Then mdrdMate.Close()
         Return blnRetSQL
 
     End Function
@@ -977,7 +978,8 @@ Public Class mFrmH1246JS
             gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, Nothing)
             blnRetSQL = False
         End Try
-        mdrdMate.Close()
+        ' 初回の ExecuteReader が失敗した場合、リーダーは未設定
+        If mdrdMate IsNot Nothing Then mdrdMate.Close()
         Return blnRetSQL
 
     End Function
@@ -1675,9 +1677,10 @@ Public Class mFrmH1246JS
             .CntFP.Refresh()
 
             blnRetsub = FncSyohn_Get()
-            ' With zero product rows, message 15 is shown and no transaction is started.
+            ' With zero product rows, message 15 is shown and no transaction is started. A failed
+            ' read (logged) shows a read error instead.
             mdecRec_Cnt = CDec(gdtbMain.Rows.Count)
-            If mdecRec_Cnt > 0 Then
+            If blnRetsub = True AndAlso mdecRec_Cnt > 0 Then
                 .CntFP.mcntFPintPbar(1) = 2
                 .CntFP.cntsubFP_Disp(6)
                 .CntFP.Refresh()
@@ -1715,9 +1718,17 @@ Public Class mFrmH1246JS
                     Else 'UPDATEエラー
                         blnRetsub = False
                     End If
+                    ' 書出エラー（ロールバック・ログ出力済み）
+                    If blnRetsub = False Then
+                        .CntFP.mcntFPstrMsg = "データー書出エラーです。"
+                        .CntFP.cntsubFP_Disp(5)
+                    End If
                 Else
                     blnRetsub = False
                 End If
+            ElseIf blnRetsub = False Then
+                .CntFP.mcntFPstrMsg = "データー読込エラーです。"
+                .CntFP.cntsubFP_Disp(5)
             Else
                 If gobjCommDB.FncGET_MSG(15, 15) = True Then
                     MsgBox(gobjCommDB.mstrMsg_1)

@@ -124,7 +124,7 @@ Public Class RunTests
             Dim frmSum As Frm集計明細 = fnc集計明細(frm, "100")
             subKey(frmSum, Keys.F12)
             Assert.True(fncWait(Function() Not frmSum.Visible))
-            Assert.Equal("データー書出中です。", fncUI(frm, Function() frm.CntFP.lblMsg.Text))
+            Assert.Equal("データー書出エラーです。", fncUI(frm, Function() frm.CntFP.lblMsg.Text))
             Assert.Equal(0, fnc件数("SELECT COUNT(*) FROM CRSSMALL_REQ") + fnc件数("SELECT COUNT(*) FROM SYOHN WHERE HKOSU <> 0"))
             Assert.Matches("H1246JS,ERR, UPDATE IDOTZ  SET", File.ReadAllLines(gstrLogFile).Last())
             sub終了(frm)
