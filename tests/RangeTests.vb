@@ -1,5 +1,5 @@
 ''' <summary>
-''' 範囲画面（#3）：見出し・ファンクションキー・入力項目、F3・Shift+F1・F1
+''' 範囲画面：見出し・ファンクションキー・入力項目、F3・Shift+F1・F1
 ''' </summary>
 Public Class RangeTests
     <Fact>

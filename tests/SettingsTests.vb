@@ -1,5 +1,5 @@
 ''' <summary>
-''' Shift+F5 設定（#5）：画面定義ファイルのプリンターの表示・保存・中止
+''' Shift+F5 設定：画面定義ファイルのプリンターの表示・保存・中止
 ''' </summary>
 Public Class SettingsTests
     ' Shift+F5 で設定画面を開き、プリンター欄を返す
