@@ -468,7 +468,6 @@ Public Class mFrmH1246JS
 
         If System.IO.File.Exists(mstrXml画面定義_File) = True Then
             Dim streamReader As StreamReader = New StreamReader(mstrXml画面定義_File, Shift_JIS)
-            Dim XmlData As XmlData = New XmlData
             Try
                 mXml画面定義 = serializer.Deserialize(streamReader)
                 streamReader.Close()
@@ -987,8 +986,6 @@ Public Class mFrmH1246JS
 #End Region
 #Region "イベントFunction"
     Public Sub gFrmプリント範囲_TxtIn(ByVal e As Integer)
-        Dim aInt As Integer
-        aInt = e
 
     End Sub
     Public Sub gFrmプリント範囲_ShownGo()
@@ -1014,8 +1011,6 @@ Public Class mFrmH1246JS
     '年月            1
     '日付            2
     Public Sub gFrmプリント範囲_TxtChg(ByVal e As Integer)
-        Dim aInt As Integer
-        aInt = e
         With gFrmプリント範囲
         End With
     End Sub
@@ -1023,16 +1018,10 @@ Public Class mFrmH1246JS
 
     Public Sub gFrmプリント範囲_Lost(ByVal e As Integer)
 
-        Dim aInt As Integer
-
-
         If gFrmプリント範囲 Is Nothing Then
             Exit Sub
         End If
         With gFrmプリント範囲
-            If .mblnChk_Cancel = False Then
-                aInt = e
-            End If
             .mblnChk_Cancel = False
         End With
     End Sub
@@ -1107,12 +1096,10 @@ Public Class mFrmH1246JS
     End Sub
 
     Public Sub gFrmプリント範囲_Got(ByVal e As Integer)
-        Dim aInt As Integer
 
         ' Repeated focus events for the same item are ignored.
         If (mintBakGot_e <> e) Then
             mintBakGot_e = e
-            aInt = e
             With gFrmプリント範囲
 
             End With
@@ -1256,7 +1243,6 @@ Public Class mFrmH1246JS
         Dim strBuff As String
         intInsCnt = FncSQL_write_Exec_No(cmdMate, WpstrSQL)
         If intInsCnt < 0 Then
-            FncCrossMall_Insert = False
             Return False
         End If
         strBuff = ","
@@ -1302,7 +1288,6 @@ Public Class mFrmH1246JS
         Dim intDelCnt As Integer
         intDelCnt = FncSQL_write_Exec_No(cmdMate, WpstrSQL)
         If intDelCnt < 0 Then
-            FncIdotz_SendFlag = False
             Return False
         End If
         cmdMate = Nothing
@@ -1322,7 +1307,6 @@ Public Class mFrmH1246JS
 
         ' 在庫数
 
-        strBuff = ""
         strBuff = ""
         strBuff = strBuff & " SELECT  "
         strBuff = strBuff & "    NVL(TENPO   ,0   ) as TENPO "
@@ -1596,7 +1580,6 @@ Public Class mFrmH1246JS
                     If fnc実行条件チェック() = True Then Call Fnc処理実行()
             End Select
         End With
-        e = 0
     End Sub
 #End Region
 #Region "実行前チェック処理"
@@ -1642,10 +1625,10 @@ Public Class mFrmH1246JS
             '追加処理
             gintMaker = CInt(.txtメーカーFrom.Text)
             gstrHinbanF = Trim(.txt品番From.Text)
-            gstrColorF = Trim(Trim(.txtカラー名称From.Text))
-            gstrColorT = Trim(Trim(.txtカラー名称To.Text))
-            gstrSsizeF = Trim(Trim(.txtサイズ名称From.Text))
-            gstrSsizeT = Trim(Trim(.txtサイズ名称To.Text))
+            gstrColorF = Trim(.txtカラー名称From.Text)
+            gstrColorT = Trim(.txtカラー名称To.Text)
+            gstrSsizeF = Trim(.txtサイズ名称From.Text)
+            gstrSsizeT = Trim(.txtサイズ名称To.Text)
             ' A blank From is replaced by one space so that the BETWEEN lower bound is never
             ' empty. The To values are used as typed.
             If gstrColorF = vbNullString Then
@@ -1679,7 +1662,7 @@ Public Class mFrmH1246JS
             blnRetsub = FncSyohn_Get()
             ' With zero product rows, message 15 is shown and no transaction is started. A failed
             ' read (logged) shows a read error instead.
-            mdecRec_Cnt = CDec(gdtbMain.Rows.Count)
+            mdecRec_Cnt = gdtbMain.Rows.Count
             If blnRetsub = True AndAlso mdecRec_Cnt > 0 Then
                 .CntFP.mcntFPintPbar(1) = 2
                 .CntFP.cntsubFP_Disp(6)
