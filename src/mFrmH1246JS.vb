@@ -1285,9 +1285,9 @@ Public Class mFrmH1246JS
         With cmdMate
             .Parameters.Add(prmSyohn)
         End With
-        Dim intDelCnt As Integer
-        intDelCnt = FncSQL_write_Exec_No(cmdMate, WpstrSQL)
-        If intDelCnt < 0 Then
+        Dim intUpdCnt As Integer
+        intUpdCnt = FncSQL_write_Exec_No(cmdMate, WpstrSQL)
+        If intUpdCnt < 0 Then
             Return False
         End If
         cmdMate = Nothing
@@ -1391,10 +1391,10 @@ Public Class mFrmH1246JS
             .Parameters.Add(prmSyohn)
         End With
 
-        Dim intDelCnt As Integer
-        intDelCnt = FncSQL_write_Exec_No(cmdMate, strBuff)
+        Dim intUpdCnt As Integer
+        intUpdCnt = FncSQL_write_Exec_No(cmdMate, strBuff)
 
-        If intDelCnt < 0 Then
+        If intUpdCnt < 0 Then
             Return False
         End If
         cmdMate = Nothing
@@ -1500,7 +1500,7 @@ Public Class mFrmH1246JS
     End Function
     Private Sub subdtbData_To_dtbMain_Syori()
 
-        Dim intsiire As Integer
+        Dim intCnt As Integer
         Dim W_RecCnt As Integer
 
         With gFrm集計明細
@@ -1508,8 +1508,8 @@ Public Class mFrmH1246JS
             W_RecCnt = .gudtOutTable_1.Rows.Count
             'データー読み込み
 
-            For intsiire = 0 To W_RecCnt - 1
-                Call subRowData_Syori(.gudtOutTable_1.Rows(intsiire))
+            For intCnt = 0 To W_RecCnt - 1
+                Call subRowData_Syori(.gudtOutTable_1.Rows(intCnt))
             Next
 
         End With
